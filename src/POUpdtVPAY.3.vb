@@ -4,14 +4,14 @@ Imports MyFunctions
 Partial Public Class POUpdtVPAY
     Inherits System.Windows.Forms.Form
 
-    Private Sub cmdrev_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdrev_Click(sender As System.Object, e As System.EventArgs) Handles cmdRev.Click
         ' Clearing CurRec and AddMode makes both read as 0, which returns the form to browse mode
         ' before the voucher is reloaded.
         CurRec = Nothing
         AddMode = Nothing
         Call InitReco()
     End Sub
-    Private Sub cmdFind_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdFind_Click(sender As System.Object, e As System.EventArgs) Handles cmdFind.Click
         TabControl1.SelectedTab = TabPage1
         Dim helpstr As String = ""
         helpstr = HelpShow("vochno", Me.Name, vochtype.Text, "vochno", "")
@@ -23,7 +23,7 @@ Partial Public Class POUpdtVPAY
             Me.InitReco()
         End If
     End Sub
-    Private Sub cmdPrev_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdPrev_Click(sender As System.Object, e As System.EventArgs) Handles cmdPrev.Click
         TabControl1.SelectedTab = TabPage1
         Dim helpstr As String = ""
         ' max over the vochno values below the current one always returns one row. When there is
@@ -47,7 +47,7 @@ Partial Public Class POUpdtVPAY
             Me.InitReco()
         End If
     End Sub
-    Private Sub cmdNext_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdNext_Click(sender As System.Object, e As System.EventArgs) Handles cmdNext.Click
         TabControl1.SelectedTab = TabPage1
         Dim helpstr As String = ""
 
@@ -71,21 +71,21 @@ Partial Public Class POUpdtVPAY
             Me.InitReco()
         End If
     End Sub
-    Private Sub h_corrcode_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub h_corrcode_Click(sender As System.Object, e As System.EventArgs) Handles h_corrcode.Click
         ' Lookups and validation act only while AddMode is 1 or more. While browsing, the codes
         ' are display only.
         If AddMode <1 Then Exit Sub
         corrcode.Text = HelpShow("bankcode", Me.Name, corrcode.Text, "acctcode", "")
         corrcode.Focus()
     End Sub
-    Private Sub corrcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub corrcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles corrcode.KeyDown
         If AddMode <1 Then Exit Sub
         If e.KeyCode = Windows.Forms.Keys.F2 Then
             corrcode.Text = HelpShow("bankcode", Me.Name, corrcode.Text, "acctcode", "")
             corrcode.Focus()
         End If
     End Sub
-    Private Sub corrcode_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub corrcode_LostFocus(sender As Object, e As System.EventArgs) Handles corrcode.LostFocus
         If AddMode <1 Then Exit Sub
         corrdesc.Text = ""
         If Len(Trim(corrcode.Text)) <> 0 Then
@@ -105,19 +105,19 @@ Partial Public Class POUpdtVPAY
             End If
         End If
     End Sub
-    Private Sub h_acctcode_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub h_acctcode_Click(sender As System.Object, e As System.EventArgs) Handles h_vendcode.Click
         If AddMode <1 Then Exit Sub
         vendcode.Text = HelpShow("vendcode", Me.Name, vendcode.Text, "acctcode", "")
         vendcode.Focus()
     End Sub
-    Private Sub acctcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub acctcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles vendcode.KeyDown
         If AddMode <1 Then Exit Sub
         If e.KeyCode = Windows.Forms.Keys.F2 Then
             vendcode.Text = HelpShow("vendcode", Me.Name, vendcode.Text, "acctcode", "")
             vendcode.Focus()
         End If
     End Sub
-    Private Sub acctcode_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub acctcode_LostFocus(sender As Object, e As System.EventArgs) Handles vendcode.LostFocus
         If AddMode <1 Then Exit Sub
         ' The name is cleared before the lookup, so an unknown or blank code leaves it empty
         ' instead of showing the previous supplier.
@@ -136,18 +136,18 @@ Partial Public Class POUpdtVPAY
         End If
     End Sub
 
-    Private Sub cmdext_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdext_Click(sender As System.Object, e As System.EventArgs) Handles cmdExt.Click
 
         Me.Close()
     End Sub
-    Private Sub ExitToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs) Handles ExitToolStripMenuItem2.Click
         Me.Close()
     End Sub
-    Private Sub ExitToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
-    Private Sub cmdSwBranch_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdSwBranch_Click(sender As System.Object, e As System.EventArgs) Handles cmdSwBranch.Click
         ' The branch can be switched only while AddMode is 0, so an entry in progress is never
         ' reloaded under another branch.
         If AddMode >0 Then Exit Sub
@@ -155,14 +155,15 @@ Partial Public Class POUpdtVPAY
         mhelp = HelpShow("brancode", Me.Name, brancode.Text, "brancode", "")
         If Len(Trim(mhelp)) > 0 Then
             brancode.Text = mhelp
+            vochno.Text = ""
             Call InitReco()
         End If
     End Sub
 
-    Private Sub corrcode_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub corrcode_TextChanged(sender As Object, e As System.EventArgs) Handles corrcode.TextChanged
 
     End Sub
-    Private Sub Amount_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub Amount_TextChanged(sender As Object, e As System.EventArgs) Handles cheqamnt.TextChanged
         If AddMode <1 Then Exit Sub
         RefrTotal()
     End Sub
@@ -219,11 +220,11 @@ Partial Public Class POUpdtVPAY
         End If
         On Error GoTo 0
     End Sub
-    Private Sub advamnt_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub advamnt_TextChanged(sender As Object, e As System.EventArgs) Handles advamnt.TextChanged
         If AddMode <1 Then Exit Sub
         RefrTotal()
     End Sub
-    Private Sub chkAdvance_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub chkAdvance_CheckedChanged(sender As Object, e As System.EventArgs) Handles chkAdvance.CheckedChanged
         If AddMode <1 Then Exit Sub
         advamnt.BackColor = IIf(advamnt.ReadOnly = True, Color.WhiteSmoke, Color.White)
         If chkAdvance.Checked Then
@@ -433,7 +434,7 @@ Partial Public Class POUpdtVPAY
         MQuery = ("Select 1 as Selected,b.tranno,b.acctcode,b.invno,b.invamnt,")
         MQuery = MQuery & ("b.whtaxpct,b.whtaxamnt,b.valueafterwhtax,")
         MQuery = MQuery & ("b.paidamnt,b.valueafterpaid,b.discamnt,b.valueafterdisc,b.invbal ")
-        MQuery = MQuery & ("From gltran b ")
+        MQuery = MQuery & ("From gltran" & sYearTag & " b ")
         ' Only lines that are not cancelled, of type INVOICEPAYMENT, for this branch, voucher and
         ' supplier are listed, in tranno order. A null iscancel counts as not cancelled.
         MQuery = MQuery & ("where (b.iscancel is null or b.iscancel<=0) ")
@@ -466,18 +467,50 @@ Partial Public Class POUpdtVPAY
         Next mrow
     End Sub
 
-    Private Sub DataGridView1_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub POUpdtVPAY_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+        InitReco()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the voucher named by brancode, vochtype and vochno, or the latest one of the type when vochno is
+    ''' blank, in browse mode. With no voucher the fields are left blank.
+    ''' </summary>
+    Private Sub InitReco()
+        AddMode = Nothing : CurRec = Nothing
+        MQuery = "select * from glmast" & sYearTag & " where brancode=@p0 and vochtype=@p1 "
+        MQuery = MQuery & IIf(Len(Trim(vochno.Text)) = 0, "order by vochno desc limit 1", "and vochno=@p2")
+        Dim DB As DataTable = getdata(dsnCompType, dsnCompStr, MQuery, Val(brancode.Text), vochtype.Text, vochno.Text)
+        Dim r As DataRow = IIf(DB.Rows.Count > 0, DB.Rows(0), DB.NewRow)
+        For Each field As TextBox In {vochno, linkvochno, vendcode, corrcode, cheqno, cheqdrwn, cheqamnt, advamnt}
+            field.Text = r(field.Name).ToString
+        Next
+        vochdate.Value = IIf(IsDBNull(r("vochdate")), Today, r("vochdate"))
+        cheqdate.Value = IIf(IsDBNull(r("cheqdate")), Today, r("cheqdate"))
+        isCancel.Visible = Val(r("iscancel").ToString) > 0
+        chkAdvance.Checked = Val(advamnt.Text) <> 0
+        advamnt.ReadOnly = True
+        vendname.Text = "" : closbal.Text = "" : corrdesc.Text = ""
+        MQuery = "select acctcode,acctdesc,closbal from glaccts" & sYearTag & " where brancode=@p0 and acctcode in (@p1,@p2)"
+        For Each acct As DataRow In getdata(dsnCompType, dsnCompStr, MQuery, Val(brancode.Text), vendcode.Text, corrcode.Text).Rows
+            If acct("acctcode") = vendcode.Text Then vendname.Text = acct("acctdesc").ToString : closbal.Text = acct("closbal").ToString
+            If acct("acctcode") = corrcode.Text Then corrdesc.Text = acct("acctdesc").ToString
+        Next
+        PopDataGridView()
+        RefrTotal()
+    End Sub
+
+    Private Sub DataGridView1_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
         If AddMode <1 Then Exit Sub
         ' DoEvents lets queued window messages run before the grid values are summed.
         Application.DoEvents()
         Application.DoEvents()
         RefrTotal()
     End Sub
-    Private Sub DataGridView1_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs)
+    Private Sub DataGridView1_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles DataGridView1.DataError
         ' Every grid data error is cancelled here and no message is shown.
         e.Cancel = True
     End Sub
-    Private Sub DataGridView1_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub DataGridView1_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles DataGridView1.KeyDown
         If AddMode <1 Then Exit Sub
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.F2
