@@ -37,9 +37,9 @@ Namespace Global.MyFunctions
             End Try
         End Function
 
-        Public Function RemoveGLLink(brancode As String, vochtype As String, vochno As String) As String
-            Return exec_sql(dsnCompType, dsnCompStr, "update glmast" & sYearTag & " set linkvochtype=null,linkvochno=null where brancode=@p0 and linkvochtype=@p1 and linkvochno=@p2", Val(brancode), vochtype, vochno)
-        End Function
+        Public Sub RemoveGLLink(brancode As String, vochtype As String, vochno As String)
+            exec_sql(dsnCompType, dsnCompStr, "update glmast" & sYearTag & " set linkvochtype=null,linkvochno=null where brancode=@p0 and linkvochtype=@p1 and linkvochno=@p2", Val(brancode), vochtype, vochno)
+        End Sub
 
         ''' <summary>
         ''' A modal list for helpcode; Enter or a double-click returns the row's returnfield, closing returns "".

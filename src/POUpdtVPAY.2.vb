@@ -46,7 +46,7 @@ Partial Public Class POUpdtVPAY
     End Sub
     Private Sub cmdEdt_Click(sender As System.Object, e As System.EventArgs) Handles cmdEdt.Click
         TabControl1.SelectedTab = TabPage1
-        If AddMode Or Len(Trim(vochno.Text)) = 0 Then Exit Sub
+        If AddMode > 0 OrElse Len(Trim(vochno.Text)) = 0 Then Exit Sub
         AddMode = 2
         advamnt.ReadOnly = Not chkAdvance.Checked
     End Sub

@@ -480,7 +480,7 @@ Partial Public Class POUpdtVPAY
         MQuery = "select * from glmast" & sYearTag & " where brancode=@p0 and vochtype=@p1 "
         MQuery = MQuery & IIf(Len(Trim(vochno.Text)) = 0, "order by vochno desc limit 1", "and vochno=@p2")
         Dim DB As DataTable = getdata(dsnCompType, dsnCompStr, MQuery, Val(brancode.Text), vochtype.Text, vochno.Text)
-        Dim r As DataRow = IIf(DB.Rows.Count > 0, DB.Rows(0), DB.NewRow)
+        Dim r As DataRow = If(DB.Rows.Count > 0, DB.Rows(0), DB.NewRow)
         For Each field As TextBox In {vochno, linkvochno, vendcode, corrcode, cheqno, cheqdrwn, cheqamnt, advamnt}
             field.Text = r(field.Name).ToString
         Next

@@ -1,5 +1,3 @@
-Imports System.Configuration
-
 Module Program
     Public Sub Main()
         Application.Run(CreateScreen())

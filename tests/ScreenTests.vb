@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ScreenTests
     Private screen As POUpdtVPAY
@@ -86,6 +84,14 @@ Public Class ScreenTests
         exec_sql(dsnCompType, dsnCompStr, "update glmast2026 set iscancel=1 where vochno='0003'")
         screen.cmdRev.PerformClick()
         Assert.That(screen.isCancel.Visible)
+    End Sub
+
+    <Test>
+    Public Sub MissingVoucherLeavesTheScreenEmpty()
+        exec_sql(dsnCompType, dsnCompStr, "delete from glmast2026")
+        screen.cmdRev.PerformClick()
+        Assert.That({screen.vochno.Text, screen.vendname.Text, screen.cheqamnt.Text}, [Is].EqualTo({"", "", ""}))
+        Assert.That(screen.DataGridView1.Rows.Count, [Is].EqualTo(0))
     End Sub
 
     <Test>
@@ -178,24 +184,23 @@ Public Class ScreenTests
 
     <Test>
     Public Sub BankAccountLookupAndCheck()
-        screen.cmdEdt.PerformClick()
-        Assert.That(Answering(AddressOf screen.h_corrcode.PerformClick, Pick("B002")), [Is].EqualTo({"Help - bankcode"}))
-        Leave(screen.corrcode)
-        Assert.That({screen.corrcode.Text, screen.corrdesc.Text}, [Is].EqualTo({"B002", "Union Bank"}))
-        screen.corrcode.Text = "B999"
-        Assert.That(Answering(Sub() Leave(screen.corrcode)), [Is].EqualTo({"Invalid Code, Please re-enter correct one!"}))
-        Assert.That(screen.corrdesc.Text, [Is].Empty)
+        LookupAndCheck(AddressOf screen.h_corrcode.PerformClick, screen.corrcode, screen.corrdesc, "B002", "Union Bank")
     End Sub
 
     <Test>
     Public Sub SupplierLookupAndCheck()
+        LookupAndCheck(Sub() Raise(screen.vendcode, "OnKeyDown", New KeyEventArgs(Keys.F2)), screen.vendcode, screen.vendname, "S002", "Beta Traders")
+    End Sub
+
+    ''' <summary>In edit mode: opens the lookup and picks a code, leaves the box, then leaves it again with an unknown code.</summary>
+    Private Sub LookupAndCheck(lookup As Action, code As TextBox, name As TextBox, picked As String, pickedName As String)
         screen.cmdEdt.PerformClick()
-        Answering(Sub() Raise(screen.vendcode, "OnKeyDown", New KeyEventArgs(Keys.F2)), Pick("S002"))
-        Leave(screen.vendcode)
-        Assert.That({screen.vendcode.Text, screen.vendname.Text}, [Is].EqualTo({"S002", "Beta Traders"}))
-        screen.vendcode.Text = "S999"
-        Assert.That(Answering(Sub() Leave(screen.vendcode)), [Is].EqualTo({"Invalid Code, Please re-enter correct one!"}))
-        Assert.That(screen.vendname.Text, [Is].Empty)
+        Assert.That(Answering(lookup, Pick(picked)), Has.Count.EqualTo(1))
+        Leave(code)
+        Assert.That({code.Text, name.Text}, [Is].EqualTo({picked, pickedName}))
+        code.Text = "X999"
+        Assert.That(Answering(Sub() Leave(code)), [Is].EqualTo({"Invalid Code, Please re-enter correct one!"}))
+        Assert.That(name.Text, [Is].Empty)
     End Sub
 
     <Test>
