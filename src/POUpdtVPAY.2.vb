@@ -32,7 +32,7 @@ Partial Public Class POUpdtVPAY
             MQuery = MQuery & "Where vochtype='" & SqlText(vochtype.Text) & "' and vochno='" & SqlText(vochno.Text) & "' and brancode=" & Val(brancode.Text) & " "
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
         End If
-        RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
+        If Len(Trim(mErrMessage)) = 0 Then RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
         If Len(Trim(mErrMessage)) > 0 Then
             misErrors = misErrors + 1
             txtMessage.Text = mErrMessage

@@ -5,7 +5,7 @@ Public Class ScreenTests
     <SetUp>
     Public Sub OpenScreen()
         screen = Program.CreateScreen()
-        For Each sql As String In {"delete from branch", "delete from glaccts2026", "delete from glmast2026", "delete from gltran2026",
+        For Each sql As String In {"drop trigger if exists failcancel", "delete from branch", "delete from glaccts2026", "delete from glmast2026", "delete from gltran2026",
             "insert into branch values (1,'Head Office'),(2,'Branch Two')",
             "insert into glaccts2026 values (1,'S001','Acme Supplies','VEND',-5400),(1,'S002','Beta Traders','VEND',-800),(1,'B001','City Bank','BANK',120000),(1,'B002','Union Bank','BANK',0)",
             "insert into glmast2026 (brancode,vochtype,vochno,vendcode,corrcode,cheqamnt,advamnt,linkvochtype,linkvochno) values (1,'VPAY','0001','S001','B001',300,0,null,null)," &
@@ -146,11 +146,12 @@ Public Class ScreenTests
     End Sub
 
     <Test>
-    Public Sub FailedCancelShowsTheMessageAndRefusesLaterClicks()
-        dsnCompStr = dsnCompStr.Replace("password=erp", "password=wrong")
+    Public Sub FailedCancelShowsTheMessageKeepsLinksAndRefusesLaterClicks()
+        exec_sql(dsnCompType, dsnCompStr, "create trigger failcancel before update on gltran2026 for each row signal sqlstate '45000' set message_text='locked'")
         Dim seen = Answering(AddressOf screen.cmdDel.PerformClick, Yes)
-        Assert.That(seen(1), Does.StartWith("Deletion Failed ......").And.Contains("Access denied"))
-        Assert.That(screen.txtMessage.Text, Does.Contain("Access denied"))
+        Assert.That(seen(1), Does.StartWith("Deletion Failed ......").And.Contains("locked"))
+        Assert.That(screen.txtMessage.Text, Does.Contain("locked"))
+        Assert.That(Row("select linkvochno from glmast2026 where vochno='0005'")(0), [Is].EqualTo("0003"))
         Assert.That(Answering(AddressOf screen.cmdDel.PerformClick), [Is].Empty)
     End Sub
 
