@@ -32,13 +32,13 @@ Partial Public Class POUpdtVPAY
             MQuery = MQuery & "Where vochtype='" & SqlText(vochtype.Text) & "' and vochno='" & SqlText(vochno.Text) & "' and brancode=" & Val(brancode.Text) & " "
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
         End If
-        If Len(Trim(mErrMessage)) = 0 Then RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
         If Len(Trim(mErrMessage)) > 0 Then
             misErrors = misErrors + 1
             txtMessage.Text = mErrMessage
             MsgBox("Deletion Failed ...... " + Trim(mErrMessage))
             Exit Sub
         End If
+        RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
         MsgBox("Document Deletion/Cancelled Seccessfully!")
         vochno.Text = ""
         AddMode = Nothing : CurRec = Nothing
