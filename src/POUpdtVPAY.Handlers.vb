@@ -4,7 +4,7 @@ Imports MyFunctions
 Partial Public Class POUpdtVPAY
     Inherits System.Windows.Forms.Form
 
-    Private Sub cmdrev_Click(sender As System.Object, e As System.EventArgs) Handles cmdRev.Click
+    Private Sub cmdRev_Click(sender As System.Object, e As System.EventArgs) Handles cmdRev.Click
         ' Clearing CurRec and AddMode makes both read as 0, which returns the form to browse mode
         ' before the voucher is reloaded.
         CurRec = Nothing
@@ -105,19 +105,19 @@ Partial Public Class POUpdtVPAY
             End If
         End If
     End Sub
-    Private Sub h_acctcode_Click(sender As System.Object, e As System.EventArgs) Handles h_vendcode.Click
+    Private Sub h_vendcode_Click(sender As System.Object, e As System.EventArgs) Handles h_vendcode.Click
         If AddMode <1 Then Exit Sub
         vendcode.Text = HelpShow("vendcode", Me.Name, vendcode.Text, "acctcode", "")
         vendcode.Focus()
     End Sub
-    Private Sub acctcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles vendcode.KeyDown
+    Private Sub vendcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles vendcode.KeyDown
         If AddMode <1 Then Exit Sub
         If e.KeyCode = Windows.Forms.Keys.F2 Then
             vendcode.Text = HelpShow("vendcode", Me.Name, vendcode.Text, "acctcode", "")
             vendcode.Focus()
         End If
     End Sub
-    Private Sub acctcode_LostFocus(sender As Object, e As System.EventArgs) Handles vendcode.LostFocus
+    Private Sub vendcode_LostFocus(sender As Object, e As System.EventArgs) Handles vendcode.LostFocus
         If AddMode <1 Then Exit Sub
         ' The name is cleared before the lookup, so an unknown or blank code leaves it empty
         ' instead of showing the previous supplier.
@@ -136,7 +136,7 @@ Partial Public Class POUpdtVPAY
         End If
     End Sub
 
-    Private Sub cmdext_Click(sender As System.Object, e As System.EventArgs) Handles cmdExt.Click
+    Private Sub cmdExt_Click(sender As System.Object, e As System.EventArgs) Handles cmdExt.Click
 
         Me.Close()
     End Sub
@@ -163,7 +163,7 @@ Partial Public Class POUpdtVPAY
     Private Sub corrcode_TextChanged(sender As Object, e As System.EventArgs) Handles corrcode.TextChanged
 
     End Sub
-    Private Sub Amount_TextChanged(sender As Object, e As System.EventArgs) Handles cheqamnt.TextChanged
+    Private Sub cheqamnt_TextChanged(sender As Object, e As System.EventArgs) Handles cheqamnt.TextChanged
         If AddMode <1 Then Exit Sub
         RefrTotal()
     End Sub
