@@ -6,9 +6,7 @@ Partial Public Class POUpdtVPAY
 
         TabControl1.SelectedTab = TabPage1
         If AddMode Then Exit Sub
-        Dim VDT As Date
         Dim msgret
-        VDT = vochdate.Value
         ' A failed cancel increments misErrors below, so later clicks stop here until misErrors is
         ' cleared.
         If misErrors > 0 Then Exit Sub

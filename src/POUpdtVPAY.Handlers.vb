@@ -13,8 +13,7 @@ Partial Public Class POUpdtVPAY
     End Sub
     Private Sub cmdFind_Click(sender As System.Object, e As System.EventArgs) Handles cmdFind.Click
         TabControl1.SelectedTab = TabPage1
-        Dim helpstr As String = ""
-        helpstr = HelpShow("vochno", Me.Name, vochtype.Text, "vochno", "")
+        Dim helpstr As String = HelpShow("vochno", Me.Name, vochtype.Text, "vochno", "")
         ' A blank result means the lookup closed without a choice, so the current voucher stays
         ' loaded.
         If Len(Trim(helpstr)) <> 0 Then
@@ -151,8 +150,7 @@ Partial Public Class POUpdtVPAY
         ' The branch can be switched only while AddMode is 0, so an entry in progress is never
         ' reloaded under another branch.
         If AddMode >0 Then Exit Sub
-        Dim mhelp As String = ""
-        mhelp = HelpShow("brancode", Me.Name, brancode.Text, "brancode", "")
+        Dim mhelp As String = HelpShow("brancode", Me.Name, brancode.Text, "brancode", "")
         If Len(Trim(mhelp)) > 0 Then
             brancode.Text = mhelp
             vochno.Text = ""
