@@ -70,6 +70,7 @@ Partial Public Class POUpdtVPAY
             MsgBox("Saving Failed ...... " + mErrMessage)
             Exit Sub
         End If
+        AddMode = Nothing : CurRec = Nothing
         InitReco()
     End Sub
 #End Region

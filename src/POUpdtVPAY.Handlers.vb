@@ -471,10 +471,9 @@ Partial Public Class POUpdtVPAY
 
     ''' <summary>
     ''' Shows the voucher named by brancode, vochtype and vochno, or the latest one of the type when vochno is
-    ''' blank, in browse mode. With no voucher the fields are left blank.
+    ''' blank. With no voucher the fields are left blank.
     ''' </summary>
     Private Sub InitReco()
-        AddMode = Nothing : CurRec = Nothing
         MQuery = "select * from glmast" & sYearTag & " where brancode=@p0 and vochtype=@p1 "
         MQuery = MQuery & IIf(Len(Trim(vochno.Text)) = 0, "order by vochno desc limit 1", "and vochno=@p2")
         Dim DB As DataTable = getdata(dsnCompType, dsnCompStr, MQuery, Val(brancode.Text), vochtype.Text, vochno.Text)
